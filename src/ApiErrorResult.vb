@@ -1,0 +1,2 @@
+Public Class ApiErrorResult
+End Class

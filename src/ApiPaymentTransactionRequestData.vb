@@ -1,0 +1,62 @@
+Public Class ApiPaymentTransactionRequestData
+    Dim _merchantId As String
+    Public Property merchantId() As String
+        Get
+            Return _merchantId
+        End Get
+        Set(ByVal value As String)
+            _merchantId = value
+        End Set
+    End Property
+
+    Dim _outletId As String
+    Public Property outletId() As String
+        Get
+            Return _outletId
+        End Get
+        Set(ByVal value As String)
+            _outletId = value
+        End Set
+    End Property
+
+    Dim _posId As String
+    Public Property posId() As String
+        Get
+            Return _posId
+        End Get
+        Set(ByVal value As String)
+            _posId = value
+        End Set
+    End Property
+
+    Dim _posRefNum As String
+    Public Property posRefNum() As String
+        Get
+            Return _posRefNum
+        End Get
+        Set(ByVal value As String)
+            _posRefNum = value
+        End Set
+    End Property
+
+    Dim _amount As Single
+    Public Property amount() As Single
+        Get
+            Return _amount
+        End Get
+        Set(ByVal value As Single)
+            _amount = value
+        End Set
+    End Property
+
+    Dim _customerQRCode As String
+    Public Property customerQRCode() As String
+        Get
+            Return _customerQRCode
+        End Get
+        Set(ByVal value As String)
+            _customerQRCode = value
+        End Set
+    End Property
+
+End Class
