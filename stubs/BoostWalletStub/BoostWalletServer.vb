@@ -245,8 +245,9 @@ Public Class BoostWalletServer
     ''' The path values after the address that url gives, or Nothing when path is not under it.
     ''' </summary>
     Private Shared Function Segments(path As String, url As String) As String()
-        If Not path.StartsWith(PathOf(url)) Then Return Nothing
-        Return path.Substring(PathOf(url).Length).Split("/"c).Select(AddressOf Uri.UnescapeDataString).ToArray()
+        Dim prefix As String = PathOf(url)
+        If Not path.StartsWith(prefix) Then Return Nothing
+        Return path.Substring(prefix.Length).Split("/"c).Select(AddressOf Uri.UnescapeDataString).ToArray()
     End Function
 
     Private Class StubError
