@@ -10,7 +10,7 @@ Public Module ApiUrl
  ''' <summary>
  ''' Every request endpoint except authentication is formed by appending a path to this base.
  ''' </summary>
- Public Const BaseUrl As String = "https://stage-wallet.boostorium.com/api/v1.0/"
+ Public Const BaseUrl As String = "https://stage-wallet.boostorium.com/api/v1.0"
 
  Public Const PostInitialPaymentTransRequest As String = BaseUrl & "/cloud/transaction/payment/req?"
  Public Const PostPaymentTransRequestCustomer As String = BaseUrl & "/cloud/transaction/payment/customerQR"

@@ -71,6 +71,8 @@ Public Class BoostWalletServer
 
     Private Function Route(request As HttpListenerRequest) As JObject
         Dim path As String = request.RawUrl
+        ' An empty path segment names no address here.
+        If path.Contains("//") Then Throw New StubError(404, "No such address: " & path)
 
         If request.HttpMethod = "POST" Then
             Dim body As JObject
