@@ -466,7 +466,7 @@ Public Class BoostAPIManager
         If webEx.Response IsNot Nothing Then
             ' This cast assumes an HTTP response. A non-HTTP WebResponse would throw here, outside
             ' any Try in this function, so the exception reaches the caller.
-            Dim statusCode As Integer = [Enum].Parse(GetType(HttpStatusCode), CInt(CType(webEx.Response, HttpWebResponse).StatusCode))
+            Dim statusCode As Integer = CType(webEx.Response, HttpWebResponse).StatusCode
             ' Example output: "Status Code : 401", then "Status Description : Unauthorized", then
             ' the response body.
             summaryException = String.Format("Status Code : {0}", statusCode) & System.Environment.NewLine
